@@ -296,9 +296,9 @@ Public Class Form1
                             Timer2.Enabled = True
                             Me.Cursor = Cursors.WaitCursor
                             Label2.Visible = True
-                            If My.Computer.Network.Ping("www.google.com") Then
+                            If My.Computer.Network.Ping(ConfigurationManager.AppSettings("PingHost")) Then
 
-                                Dim updateUrl As String = "https://updates.example/downloads/erp/updates/updfiles64/DordaFen_ERP.zip"
+                                Dim updateUrl As String = ConfigurationManager.AppSettings("UpdateServer") & "/downloads/erp/updates/updfiles64/DordaFen_ERP.zip"
                                 Dim localFilePath As String = Path.Combine(My.Application.Info.DirectoryPath, "DordaFen_ERP.zip")
 
                                 ' Ensure the directory exists
@@ -344,9 +344,9 @@ Public Class Form1
                                 Timer2.Enabled = True
                                 Me.Cursor = Cursors.WaitCursor
                                 Label2.Visible = True
-                                If My.Computer.Network.Ping("www.google.com") Then
+                                If My.Computer.Network.Ping(ConfigurationManager.AppSettings("PingHost")) Then
 
-                                    Dim updateUrl As String = "https://updates.example/downloads/erp/updates/updfiles64/DordaFen_ERP.zip"
+                                    Dim updateUrl As String = ConfigurationManager.AppSettings("UpdateServer") & "/downloads/erp/updates/updfiles64/DordaFen_ERP.zip"
                                     Dim localFilePath As String = Path.Combine(PathTxt.Text, "DordaFen_ERP.zip")
 
                                     ' Ensure the directory exists
@@ -404,9 +404,9 @@ Public Class Form1
                             Timer2.Enabled = True
                             Me.Cursor = Cursors.WaitCursor
                             Label2.Visible = True
-                            If My.Computer.Network.Ping("www.google.com") Then
+                            If My.Computer.Network.Ping(ConfigurationManager.AppSettings("PingHost")) Then
 
-                                Dim updateUrl As String = "https://updates.example/downloads/erp/updates/updfiles32/DordaFen_ERP.zip"
+                                Dim updateUrl As String = ConfigurationManager.AppSettings("UpdateServer") & "/downloads/erp/updates/updfiles32/DordaFen_ERP.zip"
                                 Dim localFilePath As String = Path.Combine(My.Application.Info.DirectoryPath, "DordaFen_ERP.zip")
 
                                 ' Ensure the directory exists
@@ -451,9 +451,9 @@ Public Class Form1
                                 Timer2.Enabled = True
                                 Me.Cursor = Cursors.WaitCursor
                                 Label2.Visible = True
-                                If My.Computer.Network.Ping("www.google.com") Then
+                                If My.Computer.Network.Ping(ConfigurationManager.AppSettings("PingHost")) Then
 
-                                    Dim updateUrl As String = "https://updates.example/downloads/erp/updates/updfiles32/DordaFen_ERP.zip"
+                                    Dim updateUrl As String = ConfigurationManager.AppSettings("UpdateServer") & "/downloads/erp/updates/updfiles32/DordaFen_ERP.zip"
                                     Dim localFilePath As String = Path.Combine(PathTxt.Text, "DordaFen_ERP.zip")
 
                                     ' Ensure the directory exists
@@ -509,9 +509,9 @@ Public Class Form1
                         Timer2.Enabled = True
                         Me.Cursor = Cursors.WaitCursor
                         Label2.Visible = True
-                        If My.Computer.Network.Ping("www.google.com") Then
+                        If My.Computer.Network.Ping(ConfigurationManager.AppSettings("PingHost")) Then
 
-                            Dim updateUrl As String = "https://updates.example/downloads/cp/updates/ChequePulse.zip"
+                            Dim updateUrl As String = ConfigurationManager.AppSettings("UpdateServer") & "/downloads/cp/updates/ChequePulse.zip"
                             Dim localFilePath As String = Path.Combine(My.Application.Info.DirectoryPath, "ChequePulse.zip")
 
                             ' Ensure the directory exists
@@ -556,9 +556,9 @@ Public Class Form1
                             Timer2.Enabled = True
                             Me.Cursor = Cursors.WaitCursor
                             Label2.Visible = True
-                            If My.Computer.Network.Ping("www.google.com") Then
+                            If My.Computer.Network.Ping(ConfigurationManager.AppSettings("PingHost")) Then
 
-                                Dim updateUrl As String = "https://updates.example/downloads/cp/updates/ChequePulse.zip"
+                                Dim updateUrl As String = ConfigurationManager.AppSettings("UpdateServer") & "/downloads/cp/updates/ChequePulse.zip"
                                 Dim localFilePath As String = Path.Combine(PathTxt.Text, "ChequePulse.zip")
 
                                 ' Ensure the directory exists
