@@ -22,14 +22,14 @@ Friend Module Driver
 
     ' Puts the program into folder, its config pointed at server and pingHost as the README says.
     Friend Sub Install(folder As String, server As String, pingHost As String, Optional exe As String = "Updator.exe")
-        For Each file In Directory.GetFiles(BuildFolder)
-            Dim name = Path.GetFileName(file)
+        For Each built In Directory.GetFiles(BuildFolder)
+            Dim name = Path.GetFileName(built)
             If name.StartsWith("Updator") OrElse name.StartsWith("System.") OrElse name = "IWshRuntimeLibrary.dll" Then
-                IO.File.Copy(file, Path.Combine(folder, name))
+                File.Copy(built, Path.Combine(folder, name))
             End If
         Next
-        IO.File.WriteAllText(Path.Combine(folder, exe & ".config"),
-            IO.File.ReadAllText(Path.Combine(BuildFolder, "Updator.exe.config")).Replace("https://updates.example", server).Replace("www.google.com", pingHost))
+        File.WriteAllText(Path.Combine(folder, exe & ".config"),
+            File.ReadAllText(Path.Combine(BuildFolder, "Updator.exe.config")).Replace("https://updates.example", server).Replace("www.google.com", pingHost))
     End Sub
 
     ' Starts exe in folder with home as $HOME, and waits for its window.
@@ -55,24 +55,31 @@ Friend Module Driver
 
     ' Waits for a shown window whose title matches pattern and returns its id.
     Friend Function WaitWindow(pattern As String) As String
-        Dim deadline = DateTime.Now.AddSeconds(30)
-        Do
-            Dim found = Xdo("search --onlyvisible --name """ & pattern & """")
-            If found <> "" Then Return found.Split(CChar(vbLf))(0)
-            If DateTime.Now > deadline Then Throw New TimeoutException("no window " & pattern)
-            Thread.Sleep(200)
-        Loop
+        Dim found = ""
+        WaitUntil(
+            Function()
+                found = Xdo("search --onlyvisible --name """ & pattern & """")
+                Return found <> ""
+            End Function)
+        Return found.Split(CChar(vbLf))(0)
     End Function
 
     Friend Sub Click(pattern As String)
         Xdo("mousemove --window " & WaitWindow(pattern) & " 5 5 click 1")
     End Sub
 
+    ' Presses OK on the open message box and waits until it has closed.
+    Friend Sub Answer()
+        Click("^OK$")
+        WaitUntil(Function() Xdo("search --onlyvisible --name ""^OK$""") = "")
+    End Sub
+
     Friend Function Control(form As Form, name As String) As Control
         Return form.Controls.Find(name, True)(0)
     End Function
 
-    Friend Sub PumpUntil(condition As Func(Of Boolean))
+    ' Waits until condition holds, handling this thread's window messages meanwhile.
+    Friend Sub WaitUntil(condition As Func(Of Boolean))
         Dim deadline = DateTime.Now.AddSeconds(30)
         While Not condition()
             If DateTime.Now > deadline Then Throw New TimeoutException()
@@ -123,7 +130,7 @@ Public Class UpdateServer
         _server = Process.Start(info)
         AddHandler _server.ErrorDataReceived, Sub(sender, e) Requests.Add(e.Data)
         _server.BeginErrorReadLine()
-        PumpUntil(Function() Listening(port))
+        WaitUntil(Function() Listening(port))
     End Sub
 
     Private Shared Function Listening(port As Integer) As Boolean

@@ -82,13 +82,13 @@ Public Class FormTests
                 End Sub)
             CType(Control(form, "Button2"), Button).PerformClick()
             Dim package As New FileInfo(Path.Combine(folder, "DordaFen_ERP.zip"))
-            PumpUntil(
+            WaitUntil(
                 Function()
                     package.Refresh()
                     Return package.Exists AndAlso package.Length > 0 AndAlso Control(form, "Label1").Text = "40000000    Of   " & package.Length
                 End Function)
             shown.Set()
-            PumpUntil(Function() message IsNot Nothing)
+            WaitUntil(Function() message IsNot Nothing)
             Assert.Equal("Update Error", message)
         End Using
     End Sub

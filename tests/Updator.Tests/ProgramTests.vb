@@ -1,5 +1,3 @@
-Imports System.Threading
-
 ' The built Updator.exe run in a child process, as a user runs it, against the stand-in update
 ' server: an update ends the whole process.
 Public Class ProgramTests
@@ -22,7 +20,7 @@ Public Class ProgramTests
         Click(choice)
         Click("^Update$")
         WaitWindow("^Update Complete$")
-        Click("^OK$")
+        Answer()
         Assert.True(program.WaitForExit(30000))
         AssertUpdated(folder, home, bits)
         Assert.Contains(_server.Requests, Function(line) line.Contains("GET /downloads/erp/updates/" & packages & "/DordaFen_ERP.zip "))
@@ -37,13 +35,13 @@ Public Class ProgramTests
         Dim asked = _server.Requests.Count
         Dim program = Start(updator, home)
         Click("^Update$")
-        Click("^OK$")
+        Answer()
         Assert.Equal(asked, _server.Requests.Count)
         Click("^C:.DordaFen_ERP$")
         Xdo("key ctrl+a type " & product)
         Click("^Update$")
         WaitWindow("^Update Complete$")
-        Click("^OK$")
+        Answer()
         Assert.True(program.WaitForExit(30000))
         AssertUpdated(product, home, "64 bit")
         Assert.False(File.Exists(Path.Combine(updator, "DordaFen_ERP.exe")))
@@ -57,7 +55,7 @@ Public Class ProgramTests
         Start(folder, NewFolder())
         Click("^Update$")
         WaitWindow("^Updator$")
-        Click("^OK$")
+        Answer()
         Assert.Equal(asked, _server.Requests.Count)
         Assert.False(File.Exists(Path.Combine(folder, "DordaFen_ERP.zip")))
         AssertOld(folder)
@@ -72,7 +70,7 @@ Public Class ProgramTests
         Start(folder, NewFolder())
         Click("^Update$")
         WaitWindow("^Update Error$")
-        Click("^OK$")
+        Answer()
         AssertOld(folder)
         Assert.False(Directory.Exists(Path.Combine(folder, "UpdateTemp")))
     End Sub
@@ -85,7 +83,7 @@ Public Class ProgramTests
         Dim program = Start(folder, home, "Updator.Tests.exe")
         Click("^Update$")
         WaitWindow("^Update Complete$")
-        Click("^OK$")
+        Answer()
         Assert.True(program.WaitForExit(30000))
         Assert.Equal("placeholder ChequePulse.exe" & vbLf, File.ReadAllText(Path.Combine(folder, "ChequePulse.exe")))
         Assert.True(File.Exists(Path.Combine(folder, "Templates", "Cheque.tpl")))
@@ -101,10 +99,7 @@ Public Class ProgramTests
         Dim window = WaitWindow("^DordaFen Updatoer$")
         Dim before = Position(window)
         Xdo("mousemove --window " & window & " 300 20 mousedown 1 sleep 0.3 mousemove_relative 20 10 sleep 0.3 mousemove_relative 20 20 sleep 0.3 mouseup 1")
-        Dim deadline = DateTime.Now.AddSeconds(10)
-        While Position(window) = before AndAlso DateTime.Now < deadline
-            Thread.Sleep(100)
-        End While
+        WaitUntil(Function() Position(window) <> before)
         Assert.Equal(New Drawing.Point(before.X + 40, before.Y + 30), Position(window))
         Click("^X$")
         Assert.True(program.WaitForExit(10000))
