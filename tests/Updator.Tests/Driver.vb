@@ -97,7 +97,11 @@ Friend Module Driver
                 Dim dialog = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f IsNot form AndAlso f.Visible)
                 If dialog IsNot Nothing Then
                     timer.Stop()
-                    answer(dialog)
+                    Try
+                        answer(dialog)
+                    Catch
+                        dialog.Close() ' never left waiting: the test's own checks fail instead
+                    End Try
                 End If
             End Sub
         timer.Start()

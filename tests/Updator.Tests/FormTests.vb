@@ -82,13 +82,16 @@ Public Class FormTests
                 End Sub)
             CType(Control(form, "Button2"), Button).PerformClick()
             Dim package As New FileInfo(Path.Combine(folder, "DordaFen_ERP.zip"))
-            WaitUntil(
-                Function()
-                    package.Refresh()
-                    Return package.Exists AndAlso package.Length > 0 AndAlso Control(form, "Label1").Text = "40000000    Of   " & package.Length
-                End Function)
-            shown.Set()
-            WaitUntil(Function() message IsNot Nothing)
+            Try
+                WaitUntil(
+                    Function()
+                        package.Refresh()
+                        Return package.Exists AndAlso package.Length > 0 AndAlso Control(form, "Label1").Text = "40000000    Of   " & package.Length
+                    End Function)
+            Finally
+                shown.Set()
+                WaitUntil(Function() message IsNot Nothing)
+            End Try
             Assert.Equal("Update Error", message)
         End Using
     End Sub
