@@ -247,7 +247,7 @@ Public Class Form1
                         proc.Kill()
                         proc.WaitForExit()
                     Catch ex As Exception
-                        Console.WriteLine("Error closing. Please close DordaFen before update or restart your computer. " & processName & ": " & ex.Message)
+                        MessageBox.Show("Error closing. Please close DordaFen before update or restart your computer. " & processName & ": " & ex.Message)
                     End Try
                 Next
             Else
@@ -317,9 +317,15 @@ Public Class Form1
 
                             Else
                                 MsgBox("Computer not connected to the internet.")
+                                Timer2.Enabled = False
+                                Button1.Enabled = True
+                                Button2.Enabled = True
                             End If
                         Catch ex As Exception
                             MsgBox("An error occurred: " & ex.Message)
+                            Timer2.Enabled = False
+                            Button1.Enabled = True
+                            Button2.Enabled = True
                         End Try
 
 
@@ -365,9 +371,15 @@ Public Class Form1
 
                                 Else
                                     MsgBox("Computer not connected to the internet.")
+                                    Timer2.Enabled = False
+                                    Button1.Enabled = True
+                                    Button2.Enabled = True
                                 End If
                             Catch ex As Exception
                                 MsgBox("An error occurred: " & ex.Message)
+                                Timer2.Enabled = False
+                                Button1.Enabled = True
+                                Button2.Enabled = True
                             End Try
 
 
@@ -425,9 +437,15 @@ Public Class Form1
 
                             Else
                                 MsgBox("Computer not connected to the internet.")
+                                Timer2.Enabled = False
+                                Button1.Enabled = True
+                                Button2.Enabled = True
                             End If
                         Catch ex As Exception
                             MsgBox("An error occurred: " & ex.Message)
+                            Timer2.Enabled = False
+                            Button1.Enabled = True
+                            Button2.Enabled = True
                         End Try
 
 
@@ -472,9 +490,15 @@ Public Class Form1
 
                                 Else
                                     MsgBox("Computer not connected to the internet.")
+                                    Timer2.Enabled = False
+                                    Button1.Enabled = True
+                                    Button2.Enabled = True
                                 End If
                             Catch ex As Exception
                                 MsgBox("An error occurred: " & ex.Message)
+                                Timer2.Enabled = False
+                                Button1.Enabled = True
+                                Button2.Enabled = True
                             End Try
 
 
@@ -530,9 +554,15 @@ Public Class Form1
 
                         Else
                             MsgBox("Computer not connected to the internet.")
+                            Timer2.Enabled = False
+                            Button1.Enabled = True
+                            Button2.Enabled = True
                         End If
                     Catch ex As Exception
                         MsgBox("An error occurred: " & ex.Message)
+                        Timer2.Enabled = False
+                        Button1.Enabled = True
+                        Button2.Enabled = True
                     End Try
 
 
@@ -577,9 +607,15 @@ Public Class Form1
 
                             Else
                                 MsgBox("Computer not connected to the internet.")
+                                Timer2.Enabled = False
+                                Button1.Enabled = True
+                                Button2.Enabled = True
                             End If
                         Catch ex As Exception
                             MsgBox("An error occurred: " & ex.Message)
+                            Timer2.Enabled = False
+                            Button1.Enabled = True
+                            Button2.Enabled = True
                         End Try
 
 
@@ -614,9 +650,11 @@ Public Class Form1
                 Dim updateTempFolder As String = Path.Combine(currentExecutingFolder, "UpdateTemp")
 
                 Try
-                    If Not File.Exists(dordafenERPFilePath) Then
+                    If e.Error IsNot Nothing OrElse Not File.Exists(dordafenERPFilePath) Then
                         MessageBox.Show("Update file was not downloaded." & vbCrLf & vbCrLf & "Your existing DordaFen files were not changed.",
                                         "Update Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        Button1.Enabled = True
+                        Button2.Enabled = True
                         Me.Cursor = Cursors.Default
                         Exit Sub
                     End If
@@ -640,11 +678,21 @@ Public Class Form1
                     Dim finalERPFile As String = Path.Combine(currentExecutingFolder, "DordaFen_ERP.exe")
                     Dim finalPOSFile As String = Path.Combine(currentExecutingFolder, "DordaFen_POS.exe")
 
-                    If File.Exists(finalERPFile) Then File.Delete(finalERPFile)
-                    If File.Exists(finalPOSFile) Then File.Delete(finalPOSFile)
+                    ' Keep the old executables until both new ones are in place
+                    If File.Exists(finalERPFile) Then File.Copy(finalERPFile, finalERPFile & ".old", True)
+                    If File.Exists(finalPOSFile) Then File.Copy(finalPOSFile, finalPOSFile & ".old", True)
 
-                    File.Copy(extractedERPFile, finalERPFile, True)
-                    File.Copy(extractedPOSFile, finalPOSFile, True)
+                    Try
+                        File.Copy(extractedERPFile, finalERPFile, True)
+                        File.Copy(extractedPOSFile, finalPOSFile, True)
+                    Catch
+                        If File.Exists(finalERPFile & ".old") Then File.Copy(finalERPFile & ".old", finalERPFile, True)
+                        If File.Exists(finalPOSFile & ".old") Then File.Copy(finalPOSFile & ".old", finalPOSFile, True)
+                        Throw
+                    Finally
+                        File.Delete(finalERPFile & ".old")
+                        File.Delete(finalPOSFile & ".old")
+                    End Try
 
                     CopyFolderContents(updateTempFolder, currentExecutingFolder, True)
                     DeleteFolderSafely(updateTempFolder)
@@ -662,6 +710,8 @@ Public Class Form1
                                     "Your existing DordaFen files were not replaced." & vbCrLf & vbCrLf &
                                     "Error: " & ex.Message,
                                     "Update Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    Button1.Enabled = True
+                    Button2.Enabled = True
                     Me.Cursor = Cursors.Default
                 End Try
 
@@ -673,9 +723,11 @@ Public Class Form1
                 Dim updateTempFolder As String = Path.Combine(selectedPath, "UpdateTemp")
 
                 Try
-                    If Not File.Exists(dordafenERPFilePath) Then
+                    If e.Error IsNot Nothing OrElse Not File.Exists(dordafenERPFilePath) Then
                         MessageBox.Show("Update file was not downloaded." & vbCrLf & vbCrLf & "Your existing DordaFen files were not changed.",
                                         "Update Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        Button1.Enabled = True
+                        Button2.Enabled = True
                         Me.Cursor = Cursors.Default
                         Exit Sub
                     End If
@@ -699,11 +751,21 @@ Public Class Form1
                     Dim finalERPFile As String = Path.Combine(selectedPath, "DordaFen_ERP.exe")
                     Dim finalPOSFile As String = Path.Combine(selectedPath, "DordaFen_POS.exe")
 
-                    If File.Exists(finalERPFile) Then File.Delete(finalERPFile)
-                    If File.Exists(finalPOSFile) Then File.Delete(finalPOSFile)
+                    ' Keep the old executables until both new ones are in place
+                    If File.Exists(finalERPFile) Then File.Copy(finalERPFile, finalERPFile & ".old", True)
+                    If File.Exists(finalPOSFile) Then File.Copy(finalPOSFile, finalPOSFile & ".old", True)
 
-                    File.Copy(extractedERPFile, finalERPFile, True)
-                    File.Copy(extractedPOSFile, finalPOSFile, True)
+                    Try
+                        File.Copy(extractedERPFile, finalERPFile, True)
+                        File.Copy(extractedPOSFile, finalPOSFile, True)
+                    Catch
+                        If File.Exists(finalERPFile & ".old") Then File.Copy(finalERPFile & ".old", finalERPFile, True)
+                        If File.Exists(finalPOSFile & ".old") Then File.Copy(finalPOSFile & ".old", finalPOSFile, True)
+                        Throw
+                    Finally
+                        File.Delete(finalERPFile & ".old")
+                        File.Delete(finalPOSFile & ".old")
+                    End Try
 
                     CopyFolderContents(updateTempFolder, selectedPath, True)
 
@@ -723,6 +785,8 @@ Public Class Form1
                                     "Your existing DordaFen files were not replaced." & vbCrLf & vbCrLf &
                                     "Error: " & ex.Message,
                                     "Update Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    Button1.Enabled = True
+                    Button2.Enabled = True
                     Me.Cursor = Cursors.Default
                 End Try
 
@@ -747,9 +811,11 @@ Public Class Form1
                 Dim updateTempFolder As String = Path.Combine(currentExecutingFolder, "UpdateTemp")
 
                 Try
-                    If Not File.Exists(dordafenERPFilePath) Then
+                    If e.Error IsNot Nothing OrElse Not File.Exists(dordafenERPFilePath) Then
                         MessageBox.Show("Update file was not downloaded." & vbCrLf & vbCrLf & "Your existing ChequePulse files were not changed.",
                                         "Update Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        Button1.Enabled = True
+                        Button2.Enabled = True
                         Me.Cursor = Cursors.Default
                         Exit Sub
                     End If
@@ -767,9 +833,17 @@ Public Class Form1
 
                     Dim finalERPFile As String = Path.Combine(currentExecutingFolder, "ChequePulse.exe")
 
-                    If File.Exists(finalERPFile) Then File.Delete(finalERPFile)
+                    ' Keep the old executable until the new one is in place
+                    If File.Exists(finalERPFile) Then File.Copy(finalERPFile, finalERPFile & ".old", True)
 
-                    File.Copy(extractedERPFile, finalERPFile, True)
+                    Try
+                        File.Copy(extractedERPFile, finalERPFile, True)
+                    Catch
+                        If File.Exists(finalERPFile & ".old") Then File.Copy(finalERPFile & ".old", finalERPFile, True)
+                        Throw
+                    Finally
+                        File.Delete(finalERPFile & ".old")
+                    End Try
 
                     CopyFolderContents(updateTempFolder, currentExecutingFolder, True)
                     DeleteFolderSafely(updateTempFolder)
@@ -786,6 +860,8 @@ Public Class Form1
                                     "Your existing ChequePulse files were not replaced." & vbCrLf & vbCrLf &
                                     "Error: " & ex.Message,
                                     "Update Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    Button1.Enabled = True
+                    Button2.Enabled = True
                     Me.Cursor = Cursors.Default
                 End Try
 
@@ -797,9 +873,11 @@ Public Class Form1
                 Dim updateTempFolder As String = Path.Combine(selectedPath, "UpdateTemp")
 
                 Try
-                    If Not File.Exists(dordafenERPFilePath) Then
+                    If e.Error IsNot Nothing OrElse Not File.Exists(dordafenERPFilePath) Then
                         MessageBox.Show("Update file was not downloaded." & vbCrLf & vbCrLf & "Your existing ChequePulse files were not changed.",
                                         "Update Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        Button1.Enabled = True
+                        Button2.Enabled = True
                         Me.Cursor = Cursors.Default
                         Exit Sub
                     End If
@@ -817,10 +895,17 @@ Public Class Form1
 
                     Dim finalERPFile As String = Path.Combine(selectedPath, "ChequePulse.exe")
 
-                    If File.Exists(finalERPFile) Then File.Delete(finalERPFile)
+                    ' Keep the old executable until the new one is in place
+                    If File.Exists(finalERPFile) Then File.Copy(finalERPFile, finalERPFile & ".old", True)
 
-
-                    File.Copy(extractedERPFile, finalERPFile, True)
+                    Try
+                        File.Copy(extractedERPFile, finalERPFile, True)
+                    Catch
+                        If File.Exists(finalERPFile & ".old") Then File.Copy(finalERPFile & ".old", finalERPFile, True)
+                        Throw
+                    Finally
+                        File.Delete(finalERPFile & ".old")
+                    End Try
 
                     CopyFolderContents(updateTempFolder, selectedPath, True)
 
@@ -839,6 +924,8 @@ Public Class Form1
                                     "Your existing ChequePulse files were not replaced." & vbCrLf & vbCrLf &
                                     "Error: " & ex.Message,
                                     "Update Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    Button1.Enabled = True
+                    Button2.Enabled = True
                     Me.Cursor = Cursors.Default
                 End Try
 

@@ -52,10 +52,11 @@ Public Class FormTests
         End Using
     End Sub
 
-    ' The package comes from this test's own server (App.config), which sends half of it, waits
-    ' until the form has shown the bytes so far, then breaks off: the update fails.
+    ' The package comes from this test's own server (App.config), which sends half of it in one
+    ' chunk of 400000 bytes, waits until the form has shown the bytes so far, then breaks off: the
+    ' package was not downloaded.
     <Fact>
-    Public Sub DownloadShowsTheBytesSoFar()
+    Public Sub DownloadShowsTheBytesSoFarAndACutOffDownloadIsNotUpdated()
         Dim folder = NewFolder("AppName.dll")
         Dim listener As New TcpListener(IPAddress.Loopback, 18931)
         listener.Start()
@@ -64,7 +65,7 @@ Public Class FormTests
             Sub()
                 Using client = listener.AcceptTcpClient(), stream = client.GetStream()
                     stream.Read(New Byte(4095) {}, 0, 4096)
-                    Dim head = Text.Encoding.ASCII.GetBytes("HTTP/1.0 200 OK" & vbCrLf & "Content-Length: 400000" & vbCrLf & vbCrLf)
+                    Dim head = Text.Encoding.ASCII.GetBytes("HTTP/1.1 200 OK" & vbCrLf & "Transfer-Encoding: chunked" & vbCrLf & vbCrLf & "61a80" & vbCrLf)
                     stream.Write(head, 0, head.Length)
                     stream.Write(New Byte(199999) {}, 0, 200000)
                     shown.Wait(30000)
@@ -77,7 +78,8 @@ Public Class FormTests
             Dim message As String = Nothing
             WhenDialogOpens(form,
                 Sub(box)
-                    message = box.Text
+                    ' Mono's message box keeps its text in msgbox_text
+                    message = box.Text & ": " & CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box))
                     box.Close()
                 End Sub)
             CType(Control(form, "Button2"), Button).PerformClick()
@@ -92,7 +94,7 @@ Public Class FormTests
                 shown.Set()
                 WaitUntil(Function() message IsNot Nothing)
             End Try
-            Assert.Equal("Update Error", message)
+            Assert.StartsWith("Update Error: Update file was not downloaded.", message)
         End Using
     End Sub
 End Class

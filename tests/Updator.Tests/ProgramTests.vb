@@ -48,31 +48,46 @@ Public Class ProgramTests
     End Sub
 
     <Fact>
-    Public Sub APingHostThatCannotBeLookedUpDownloadsNothing()
+    Public Sub APingHostThatCannotBeLookedUpDownloadsNothingAndXStillCloses()
         Dim folder = NewFolder("AppName.dll", "DordaFen_ERP.exe", "DordaFen_POS.exe")
         Install(folder, _server.Address, "updator-ping-host.invalid")
         Dim asked = _server.Requests.Count
-        Start(folder, NewFolder())
+        Dim program = Start(folder, NewFolder())
         Click("^Update$")
         WaitWindow("^Updator$")
         Answer()
         Assert.Equal(asked, _server.Requests.Count)
         Assert.False(File.Exists(Path.Combine(folder, "DordaFen_ERP.zip")))
         AssertOld(folder)
+        Click("^X$")
+        Assert.True(program.WaitForExit(10000))
     End Sub
 
+    ' A DordaFen_POS.exe that cannot be replaced stands for one that is locked: made immutable.
     <Theory>
-    <InlineData(True)>
-    <InlineData(False)>
-    Public Sub AFailedUpdateKeepsTheOldFiles(packageLacksPOS As Boolean)
+    <InlineData("package without DordaFen_POS.exe")>
+    <InlineData("no package")>
+    <InlineData("DordaFen_POS.exe cannot be replaced")>
+    Public Sub AFailedUpdateKeepsTheOldFilesAndXStillCloses(failure As String)
         Dim folder = NewFolder("AppName.dll", "DordaFen_ERP.exe", "DordaFen_POS.exe")
-        Install(folder, If(packageLacksPOS, _server.WithoutPOS("broken"), _server.Address & "/missing"), "localhost")
-        Start(folder, NewFolder())
-        Click("^Update$")
-        WaitWindow("^Update Error$")
-        Answer()
-        AssertOld(folder)
-        Assert.False(Directory.Exists(Path.Combine(folder, "UpdateTemp")))
+        Dim pos = Path.Combine(folder, "DordaFen_POS.exe")
+        Dim server = If(failure = "no package", _server.Address & "/missing", _server.Address)
+        If failure.StartsWith("package") Then server = _server.WithoutPOS("broken")
+        Install(folder, server, "localhost")
+        If failure.EndsWith("replaced") Then Process.Start("chattr", "+i " & pos).WaitForExit()
+        Try
+            Dim program = Start(folder, NewFolder())
+            Click("^Update$")
+            WaitWindow("^Update Error$")
+            Answer()
+            AssertOld(folder)
+            Assert.False(Directory.Exists(Path.Combine(folder, "UpdateTemp")))
+            Assert.Empty(Directory.GetFiles(folder, "*.old"))
+            Click("^X$")
+            Assert.True(program.WaitForExit(10000))
+        Finally
+            Process.Start("chattr", "-i " & pos).WaitForExit()
+        End Try
     End Sub
 
     <Fact>
