@@ -678,21 +678,7 @@ Public Class Form1
                     Dim finalERPFile As String = Path.Combine(currentExecutingFolder, "DordaFen_ERP.exe")
                     Dim finalPOSFile As String = Path.Combine(currentExecutingFolder, "DordaFen_POS.exe")
 
-                    ' Keep the old executables until both new ones are in place
-                    If File.Exists(finalERPFile) Then File.Copy(finalERPFile, finalERPFile & ".old", True)
-                    If File.Exists(finalPOSFile) Then File.Copy(finalPOSFile, finalPOSFile & ".old", True)
-
-                    Try
-                        File.Copy(extractedERPFile, finalERPFile, True)
-                        File.Copy(extractedPOSFile, finalPOSFile, True)
-                    Catch
-                        If File.Exists(finalERPFile & ".old") Then File.Copy(finalERPFile & ".old", finalERPFile, True)
-                        If File.Exists(finalPOSFile & ".old") Then File.Copy(finalPOSFile & ".old", finalPOSFile, True)
-                        Throw
-                    Finally
-                        File.Delete(finalERPFile & ".old")
-                        File.Delete(finalPOSFile & ".old")
-                    End Try
+                    ReplaceFilesSafely({extractedERPFile, extractedPOSFile}, {finalERPFile, finalPOSFile})
 
                     CopyFolderContents(updateTempFolder, currentExecutingFolder, True)
                     DeleteFolderSafely(updateTempFolder)
@@ -751,21 +737,7 @@ Public Class Form1
                     Dim finalERPFile As String = Path.Combine(selectedPath, "DordaFen_ERP.exe")
                     Dim finalPOSFile As String = Path.Combine(selectedPath, "DordaFen_POS.exe")
 
-                    ' Keep the old executables until both new ones are in place
-                    If File.Exists(finalERPFile) Then File.Copy(finalERPFile, finalERPFile & ".old", True)
-                    If File.Exists(finalPOSFile) Then File.Copy(finalPOSFile, finalPOSFile & ".old", True)
-
-                    Try
-                        File.Copy(extractedERPFile, finalERPFile, True)
-                        File.Copy(extractedPOSFile, finalPOSFile, True)
-                    Catch
-                        If File.Exists(finalERPFile & ".old") Then File.Copy(finalERPFile & ".old", finalERPFile, True)
-                        If File.Exists(finalPOSFile & ".old") Then File.Copy(finalPOSFile & ".old", finalPOSFile, True)
-                        Throw
-                    Finally
-                        File.Delete(finalERPFile & ".old")
-                        File.Delete(finalPOSFile & ".old")
-                    End Try
+                    ReplaceFilesSafely({extractedERPFile, extractedPOSFile}, {finalERPFile, finalPOSFile})
 
                     CopyFolderContents(updateTempFolder, selectedPath, True)
 
@@ -833,17 +805,7 @@ Public Class Form1
 
                     Dim finalERPFile As String = Path.Combine(currentExecutingFolder, "ChequePulse.exe")
 
-                    ' Keep the old executable until the new one is in place
-                    If File.Exists(finalERPFile) Then File.Copy(finalERPFile, finalERPFile & ".old", True)
-
-                    Try
-                        File.Copy(extractedERPFile, finalERPFile, True)
-                    Catch
-                        If File.Exists(finalERPFile & ".old") Then File.Copy(finalERPFile & ".old", finalERPFile, True)
-                        Throw
-                    Finally
-                        File.Delete(finalERPFile & ".old")
-                    End Try
+                    ReplaceFilesSafely({extractedERPFile}, {finalERPFile})
 
                     CopyFolderContents(updateTempFolder, currentExecutingFolder, True)
                     DeleteFolderSafely(updateTempFolder)
@@ -895,17 +857,7 @@ Public Class Form1
 
                     Dim finalERPFile As String = Path.Combine(selectedPath, "ChequePulse.exe")
 
-                    ' Keep the old executable until the new one is in place
-                    If File.Exists(finalERPFile) Then File.Copy(finalERPFile, finalERPFile & ".old", True)
-
-                    Try
-                        File.Copy(extractedERPFile, finalERPFile, True)
-                    Catch
-                        If File.Exists(finalERPFile & ".old") Then File.Copy(finalERPFile & ".old", finalERPFile, True)
-                        Throw
-                    Finally
-                        File.Delete(finalERPFile & ".old")
-                    End Try
+                    ReplaceFilesSafely({extractedERPFile}, {finalERPFile})
 
                     CopyFolderContents(updateTempFolder, selectedPath, True)
 
@@ -976,6 +928,29 @@ Public Class Form1
 
         Catch
             ' Swallow any exceptions
+        End Try
+    End Sub
+
+    ' Helper method to replace files, keeping the old ones until all new ones are in place
+    Private Sub ReplaceFilesSafely(ByVal sourceFiles() As String, ByVal destinationFiles() As String)
+        For Each destFile As String In destinationFiles
+            If File.Exists(destFile) Then File.Copy(destFile, destFile & ".old", True)
+        Next
+
+        Try
+            For i As Integer = 0 To sourceFiles.Length - 1
+                File.Copy(sourceFiles(i), destinationFiles(i), True)
+            Next
+        Catch
+            ' Put the old files back, then let the caller report the failure
+            For Each destFile As String In destinationFiles
+                If File.Exists(destFile & ".old") Then File.Copy(destFile & ".old", destFile, True)
+            Next
+            Throw
+        Finally
+            For Each destFile As String In destinationFiles
+                File.Delete(destFile & ".old")
+            Next
         End Try
     End Sub
 
