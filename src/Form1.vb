@@ -312,7 +312,7 @@ Public Class Form1
                                 ' Use WebClient with User-Agent
                                 Dim webClient As New WebClient()
                                 webClient.Headers(HttpRequestHeader.UserAgent) = "Mozilla/5.0 (Windows NT 10.0; Win64; x64) VB.NET-Updater"
-                                AddHandler webClient.DownloadFileCompleted, AddressOf webclient_DownloadDataCompleted
+                                AddHandler webClient.DownloadFileCompleted, AddressOf webClient_DownloadFileCompleted
                                 webClient.DownloadFileAsync(New Uri(updateUrl), localFilePath)
 
                             Else
@@ -366,7 +366,7 @@ Public Class Form1
                                     ' Use WebClient with User-Agent
                                     Dim webClient As New WebClient()
                                     webClient.Headers(HttpRequestHeader.UserAgent) = "Mozilla/5.0 (Windows NT 10.0; Win64; x64) VB.NET-Updater"
-                                    AddHandler webClient.DownloadFileCompleted, AddressOf webclient_DownloadDataCompleted
+                                    AddHandler webClient.DownloadFileCompleted, AddressOf webClient_DownloadFileCompleted
                                     webClient.DownloadFileAsync(New Uri(updateUrl), localFilePath)
 
                                 Else
@@ -432,7 +432,7 @@ Public Class Form1
                                 ' Use WebClient with User-Agent
                                 Dim webClient As New WebClient()
                                 webClient.Headers(HttpRequestHeader.UserAgent) = "Mozilla/5.0 (Windows NT 10.0; Win64; x64) VB.NET-Updater"
-                                AddHandler webClient.DownloadFileCompleted, AddressOf webclient_DownloadDataCompleted
+                                AddHandler webClient.DownloadFileCompleted, AddressOf webClient_DownloadFileCompleted
                                 webClient.DownloadFileAsync(New Uri(updateUrl), localFilePath)
 
                             Else
@@ -485,7 +485,7 @@ Public Class Form1
                                     ' Use WebClient with User-Agent
                                     Dim webClient As New WebClient()
                                     webClient.Headers(HttpRequestHeader.UserAgent) = "Mozilla/5.0 (Windows NT 10.0; Win64; x64) VB.NET-Updater"
-                                    AddHandler webClient.DownloadFileCompleted, AddressOf webclient_DownloadDataCompleted
+                                    AddHandler webClient.DownloadFileCompleted, AddressOf webClient_DownloadFileCompleted
                                     webClient.DownloadFileAsync(New Uri(updateUrl), localFilePath)
 
                                 Else
@@ -549,7 +549,7 @@ Public Class Form1
                             ' Use WebClient with User-Agent
                             Dim webClient As New WebClient()
                             webClient.Headers(HttpRequestHeader.UserAgent) = "Mozilla/5.0 (Windows NT 10.0; Win64; x64) VB.NET-Updater"
-                            AddHandler webClient.DownloadFileCompleted, AddressOf webclient_DownloadDataCompleted
+                            AddHandler webClient.DownloadFileCompleted, AddressOf webClient_DownloadFileCompleted
                             webClient.DownloadFileAsync(New Uri(updateUrl), localFilePath)
 
                         Else
@@ -602,7 +602,7 @@ Public Class Form1
                                 ' Use WebClient with User-Agent
                                 Dim webClient As New WebClient()
                                 webClient.Headers(HttpRequestHeader.UserAgent) = "Mozilla/5.0 (Windows NT 10.0; Win64; x64) VB.NET-Updater"
-                                AddHandler webClient.DownloadFileCompleted, AddressOf webclient_DownloadDataCompleted
+                                AddHandler webClient.DownloadFileCompleted, AddressOf webClient_DownloadFileCompleted
                                 webClient.DownloadFileAsync(New Uri(updateUrl), localFilePath)
 
                             Else
@@ -631,7 +631,7 @@ Public Class Form1
             End If
         End If
     End Sub
-    Private Sub webclient_DownloadDataCompleted(sender As Object, e As System.ComponentModel.AsyncCompletedEventArgs)
+    Private Sub webClient_DownloadFileCompleted(sender As Object, e As System.ComponentModel.AsyncCompletedEventArgs)
 
         If ApplicationNameLBL.Text = "DordaFen" Then
 
