@@ -779,11 +779,11 @@ Public Class Form1
                 Timer2.Enabled = False
 
                 Dim currentExecutingFolder As String = My.Application.Info.DirectoryPath
-                Dim dordafenERPFilePath As String = Path.Combine(currentExecutingFolder, "ChequePulse.zip")
+                Dim chequePulseFilePath As String = Path.Combine(currentExecutingFolder, "ChequePulse.zip")
                 Dim updateTempFolder As String = Path.Combine(currentExecutingFolder, "UpdateTemp")
 
                 Try
-                    If e.Error IsNot Nothing OrElse Not File.Exists(dordafenERPFilePath) Then
+                    If e.Error IsNot Nothing OrElse Not File.Exists(chequePulseFilePath) Then
                         MessageBox.Show("Update file was not downloaded." & vbCrLf & vbCrLf & "Your existing ChequePulse files were not changed.",
                                         "Update Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         Button1.Enabled = True
@@ -795,17 +795,17 @@ Public Class Form1
                     DeleteFolderSafely(updateTempFolder)
 
                     Directory.CreateDirectory(updateTempFolder)
-                    ZipFile.ExtractToDirectory(dordafenERPFilePath, updateTempFolder)
+                    ZipFile.ExtractToDirectory(chequePulseFilePath, updateTempFolder)
 
-                    Dim extractedERPFile As String = Path.Combine(updateTempFolder, "ChequePulse.exe")
+                    Dim extractedChequePulseFile As String = Path.Combine(updateTempFolder, "ChequePulse.exe")
 
-                    If Not File.Exists(extractedERPFile) Then
+                    If Not File.Exists(extractedChequePulseFile) Then
                         Throw New Exception("ChequePulse.exe was not found in the downloaded update.")
                     End If
 
-                    Dim finalERPFile As String = Path.Combine(currentExecutingFolder, "ChequePulse.exe")
+                    Dim finalChequePulseFile As String = Path.Combine(currentExecutingFolder, "ChequePulse.exe")
 
-                    ReplaceFilesSafely({extractedERPFile}, {finalERPFile})
+                    ReplaceFilesSafely({extractedChequePulseFile}, {finalChequePulseFile})
 
                     CopyFolderContents(updateTempFolder, currentExecutingFolder, True)
                     DeleteFolderSafely(updateTempFolder)
@@ -831,11 +831,11 @@ Public Class Form1
                 Timer2.Enabled = False
 
                 Dim selectedPath As String = PathTxt.Text
-                Dim dordafenERPFilePath As String = Path.Combine(selectedPath, "ChequePulse.zip")
+                Dim chequePulseFilePath As String = Path.Combine(selectedPath, "ChequePulse.zip")
                 Dim updateTempFolder As String = Path.Combine(selectedPath, "UpdateTemp")
 
                 Try
-                    If e.Error IsNot Nothing OrElse Not File.Exists(dordafenERPFilePath) Then
+                    If e.Error IsNot Nothing OrElse Not File.Exists(chequePulseFilePath) Then
                         MessageBox.Show("Update file was not downloaded." & vbCrLf & vbCrLf & "Your existing ChequePulse files were not changed.",
                                         "Update Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         Button1.Enabled = True
@@ -847,17 +847,17 @@ Public Class Form1
                     DeleteFolderSafely(updateTempFolder)
 
                     Directory.CreateDirectory(updateTempFolder)
-                    ZipFile.ExtractToDirectory(dordafenERPFilePath, updateTempFolder)
+                    ZipFile.ExtractToDirectory(chequePulseFilePath, updateTempFolder)
 
-                    Dim extractedERPFile As String = Path.Combine(updateTempFolder, "ChequePulse.exe")
+                    Dim extractedChequePulseFile As String = Path.Combine(updateTempFolder, "ChequePulse.exe")
 
-                    If Not File.Exists(extractedERPFile) Then
+                    If Not File.Exists(extractedChequePulseFile) Then
                         Throw New Exception("ChequePulse.exe was not found in the downloaded update.")
                     End If
 
-                    Dim finalERPFile As String = Path.Combine(selectedPath, "ChequePulse.exe")
+                    Dim finalChequePulseFile As String = Path.Combine(selectedPath, "ChequePulse.exe")
 
-                    ReplaceFilesSafely({extractedERPFile}, {finalERPFile})
+                    ReplaceFilesSafely({extractedChequePulseFile}, {finalChequePulseFile})
 
                     CopyFolderContents(updateTempFolder, selectedPath, True)
 
