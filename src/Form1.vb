@@ -1,7 +1,6 @@
 Imports System.Net
 Imports System.IO
 Imports System.IO.Compression
-Imports System.Drawing.Imaging
 Imports System.ComponentModel
 
 Public Class Form1
@@ -631,7 +630,7 @@ Public Class Form1
             End If
         End If
     End Sub
-    Private Sub webClient_DownloadFileCompleted(sender As Object, e As System.ComponentModel.AsyncCompletedEventArgs)
+    Private Sub webClient_DownloadFileCompleted(sender As Object, e As AsyncCompletedEventArgs)
 
         If ApplicationNameLBL.Text = "DordaFen" Then
 
